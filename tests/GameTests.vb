@@ -39,8 +39,8 @@ Public Class GameTests
 
     <Fact>
     Public Sub TwoPlayersSteerFireAndDropMinesWithTheirOwnKeys()
-        Play(1, 100, 100, 100, 600)
-        Dim keys()() As String = {New String() {"Up", "Left", "Control_R", "Shift_R"}, New String() {"w", "a", "Control_L", "Shift_L"}}
+        Play(1, 100, 100, 900, 600)
+        Dim keys()() As String = {New String() {"Up", "Left", RightCtrl, RightShift}, New String() {"w", "a", "Control_L", "Shift_L"}}
         Dim dropped As New List(Of clsObject)
         For p As Integer = 0 To 1
             Dim self As clsObject = Player(p), other As clsObject = Player(1 - p)
@@ -87,8 +87,8 @@ Public Class GameTests
     <Fact>
     Public Sub OwnShotsAndMinesNeverHitTheirPlayer()
         Play(0, 500, 400)
-        For Each key As String In {"Control_R", "Shift_R"}
-            Dim surface As Integer = If(key = "Control_R", iSkottSurfaceNr, iMinaSurfaceNr)
+        For Each key As String In {RightCtrl, RightShift}
+            Dim surface As Integer = If(key = RightCtrl, iSkottSurfaceNr, iMinaSurfaceNr)
             Assert.True(Hold(key, Function() Find(surface, Player(0)) IsNot Nothing))
             Dim dropped As clsObject = Find(surface, Player(0))
             Assert.True(WaitFor(Function() Not Objects.Contains(dropped)))

@@ -5,6 +5,9 @@ Module Keyboard
     ' The placeholders' colours: the menu with entry 1 to 4 highlighted, and the credits.
     Public ReadOnly MenuColour() As String = {"#800000", "#000080", "#800080", "#808000"}
     Public Const CreditsColour As String = "#008080"
+    ' Right Ctrl and Right Shift by their X keycodes under Xvfb: named, xdotool holds the left one too.
+    Public Const RightCtrl As String = "105"
+    Public Const RightShift As String = "62"
 
     Function Start(ByVal file As String, ByVal args As String, ByVal display As String) As Process
         Dim info As New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardOutput = True}

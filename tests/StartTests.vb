@@ -5,6 +5,7 @@ Public Class StartTests
         Dim xvfb As Process = Start("Xvfb", "-displayfd 1 -screen 0 1024x768x24", Nothing)
         Try
             Dim display As String = ":" & xvfb.StandardOutput.ReadLine()
+            Assert.True(WaitFor(Function() Run("xdotool", "getmouselocation", display).Contains("x:")))
             Using game As Process = Start("mono", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Spel.exe"), display)
                 Dim output As Tasks.Task(Of String) = game.StandardOutput.ReadToEndAsync()
                 Assert.True(WaitFor(Function() Pixel(display) = MenuColour(0), 60))
@@ -15,7 +16,8 @@ Public Class StartTests
                 Assert.EndsWith("Issuing 'End' - bye!", output.Result.TrimEnd())
             End Using
         Finally
-            xvfb.Kill()
+            Run("kill", xvfb.Id.ToString(), Nothing)
+            xvfb.WaitForExit()
         End Try
     End Sub
 End Class

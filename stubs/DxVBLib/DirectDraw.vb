@@ -146,10 +146,10 @@ Public Class DirectDrawSurface7
     End Function
 
     Public Sub Flip(ByVal ddS As DirectDrawSurface7, ByVal flags As CONST_DDFLIPFLAGS)
-        Application.DoEvents()
         Using screen As Graphics = Window.CreateGraphics()
             screen.DrawImageUnscaled(BackBuffer.Picture, 0, 0)
         End Using
+        Application.DoEvents()
     End Sub
 
     ' Colours come as Visual Basic writes them, &HBBGGRR.
