@@ -14,10 +14,12 @@ Public Class GameTests
     ''' entry 0 to 3 (Enter is left to the caller on the credits).
     ''' </summary>
     Private Shared Sub Play(ByVal entry As Integer, ByVal x0 As Single, ByVal y0 As Single, Optional ByVal x1 As Single = 1000, Optional ByVal y1 As Single = 740)
-        ' Space first, in case a game halts on a player's death.
+        ' Space first, in case a game halts on a player's death; keys that a failed test held go up.
+        Run("xdotool", "keyup Up w", Nothing)
         Run("xdotool", "keydown space", Nothing)
-        Assert.True(Hold("Escape", Function() Pixel() = MenuColour(0)))
+        Dim atMenu As Boolean = Hold("Escape", Function() Pixel() = MenuColour(0))
         Run("xdotool", "keyup space", Nothing)
+        Assert.True(atMenu)
         TempObjectsToAdd.Clear()
         For Each p As clsObject In Player
             p.V = 0 : p.R = 0 : p.XV = 0 : p.YV = 0
