@@ -30,7 +30,7 @@ Public Class DirectInputDevice
     Private Shared ReadOnly DIK() As Integer = {1, 17, 28, 29, 30, 31, 32, 42, 50, 54, 57, 78, 157, 200, 203, 205, 208}
     Private Shared ReadOnly Keysym() As Long = {&HFF1B, &H77, &HFF0D, &HFFE3, &H61, &H73, &H64, &HFFE1, &H6D, &HFFE2, &H20, &HFFAB, &HFFE4, &HFF52, &HFF51, &HFF53, &HFF54}
     Private Display As IntPtr
-    Private Keycode(16) As Byte
+    Private Keycode(DIK.Length - 1) As Byte
 
     Public Sub SetCommonDataFormat(ByVal format As CONST_DICOMMONDATAFORMATS)
     End Sub
