@@ -31,7 +31,7 @@ Module modMain
     Public credits As Integer
     Public Objects As New ArrayList
     Public TempObjectsToRemove As New ArrayList
-    Public TempObjectsToAdd As New ArrayList
+    Public TempObjectsToAdd As ArrayList = ArrayList.Synchronized(New ArrayList)
 
     Public iVit As Integer
 
@@ -197,15 +197,14 @@ Module modMain
         Objects.Add(Player(0))
         Objects.Add(Player(1))
         If nPlayers = 1 Then
-            ' In one-player mode the second player is not removed, only moved. The wrap step on
-            ' the first frame puts it at X = 1024, just past the right edge of the 1024-wide
-            ' screen.
-            Player(1).X = -1000
+            ' In one-player mode the second player is taken out of play: nothing hits it, and
+            ' monsters chase player 1 alone.
+            Objects.Remove(Player(1))
         End If
         Dim OtherPlayer As Integer
 
         ' Drifting objects arrive every 10 s and monsters every 60 s, for as long as the game
-        ' runs.
+        ' runs. The timers are disposed when it ends.
         Dim timer As New System.Timers.Timer
         Dim timer_monster As New System.Timers.Timer
 
@@ -295,9 +294,9 @@ Module modMain
             For Each Entity In Objects
                 If Entity.ÄrEttMonster Then
                     OtherPlayer = 0
-                    ' The monster chases the nearer player by straight-line distance. On a tie it
-                    ' picks player 0.
-                    If Math.Sqrt(Math.Pow(Player(1).X - Entity.X, 2) + Math.Pow(Player(1).Y - Entity.Y, 2)) < Math.Sqrt(Math.Pow(Player(0).X - Entity.X, 2) + Math.Pow(Player(0).Y - Entity.Y, 2)) Then
+                    ' The monster chases the nearer player by straight-line distance. On a tie, or in
+                    ' a one-player game, it picks player 0.
+                    If nPlayers = 2 And Math.Sqrt(Math.Pow(Player(1).X - Entity.X, 2) + Math.Pow(Player(1).Y - Entity.Y, 2)) < Math.Sqrt(Math.Pow(Player(0).X - Entity.X, 2) + Math.Pow(Player(0).Y - Entity.Y, 2)) Then
                         OtherPlayer = 1
                     End If
 
@@ -328,7 +327,7 @@ Module modMain
 
 
                 Entity.Y += Entity.YV
-                If Entity.Y < -Entity.Width Then
+                If Entity.Y < -Entity.Height Then
                     Entity.Y = 768
                 End If
                 If Entity.Y > 768 Then
@@ -384,8 +383,7 @@ Module modMain
                     Try
                         surfaces(iVit).a.DrawLine(Entity.X + (Entity.Width / 2), Entity.Y + (Entity.Height / 2), Entity.X + (Entity.Width / 2) + Math.Cos(fr) * Entity.lightradius, Entity.Y + (Entity.Height / 2) + Math.Sin(fr) * Entity.lightradius)
                     Catch ex As Exception
-                        modDD.Terminate()
-                        Console.WriteLine("!")
+                        DumpError(ex)
                     End Try
                 Next
 
@@ -429,10 +427,12 @@ Module modMain
             Next
             TempObjectsToRemove.Clear()
 
-            For Each Entity In TempObjectsToAdd
-                Objects.Add(Entity)
-            Next
-            TempObjectsToAdd.Clear()
+            SyncLock TempObjectsToAdd.SyncRoot
+                For Each Entity In TempObjectsToAdd
+                    Objects.Add(Entity)
+                Next
+                TempObjectsToAdd.Clear()
+            End SyncLock
 
             For p As Integer = 0 To (nPlayers - 1)
                 ' The cone follows the direction of travel, not R. When a player is stopped,
@@ -454,12 +454,14 @@ Module modMain
             surfPrimary.Flip(Nothing, DxVBLib.CONST_DDFLIPFLAGS.DDFLIP_WAIT)
 
         End While
+        timer.Dispose()
+        timer_monster.Dispose()
 
     End Sub
 
     ''' <summary>
-    ''' Timer events arrive outside the frame loop, so new objects go to TempObjectsToAdd. The loop
-    ''' merges them after its own pass over Objects.
+    ''' Timer events arrive outside the frame loop, so new objects go to TempObjectsToAdd, a
+    ''' synchronized list. The loop merges them under its lock after its own pass over Objects.
     ''' </summary>
     Private Sub AddMonster(ByVal source As Object, ByVal e As System.Timers.ElapsedEventArgs)
         TempObjectsToAdd.Add(New clsObject(iMonsterSurfaceNr, 1, 1, 1, 1, , , True))

@@ -77,13 +77,28 @@ Public Class GameTests
     End Sub
 
     <Fact>
-    Public Sub OnePlayerGameLeavesPlayerTwoOffTheScreen()
+    Public Sub OnePlayerGameLeavesPlayerTwoOutOfPlay()
         Play(0, 500, 400)
         Run("xdotool", "keydown w", Nothing)
         Assert.True(Hold("Up", Function() Player(0).V < -3))
         Run("xdotool", "keyup w", Nothing)
-        Assert.Equal(1024, Player(1).X)
         Assert.Equal(0, Player(1).V)
+        ' A jellyfish drifting right over player 2's place, as a timer adds it, hits nothing there.
+        Dim jellyfish As New clsObject(iAstroidSurfaceNr, 900, 740, 5, 0)
+        TempObjectsToAdd.Add(jellyfish)
+        Assert.True(WaitFor(Function() jellyfish.X < 0))
+        Assert.Equal(740, Player(1).Y)
+        Assert.DoesNotContain(Player(1), Objects.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub LeavingAGameStopsItsTimers()
+        Play(0, 500, 400)
+        Assert.True(Hold("Escape", Function() Pixel() = MenuColour(0)))
+        TempObjectsToAdd.Clear()
+        ' A game's timer adds a jellyfish every 10 s.
+        Thread.Sleep(10500)
+        Assert.Empty(TempObjectsToAdd)
     End Sub
 
     <Fact>
@@ -137,10 +152,13 @@ Public Class GameTests
 
     <Fact>
     Public Sub MonsterHeadsForTheNearerPlayer()
-        Play(1, 900, 700, 10, 400)
-        Assert.True(Hold("m", Function() Find(iMonsterSurfaceNr) IsNot Nothing))
-        Assert.True(WaitFor(Function() PlayerLives(1) = 2))
-        Assert.Equal(3, PlayerLives(0))
+        ' Player 2 is nearer; in a one-player game the monster heads for player 1 all the same.
+        For Each p As Integer In {1, 0}
+            Play(p, 300, 500, 10, 100)
+            Assert.True(Hold("m", Function() Find(iMonsterSurfaceNr) IsNot Nothing))
+            Assert.True(WaitFor(Function() PlayerLives(p) = 2))
+            Assert.Equal(3, PlayerLives(1 - p))
+        Next
     End Sub
 
     <Fact>
