@@ -223,9 +223,9 @@ Module modMain
         While Not aKeys(DI_ESC).Active
 
             ' The light surface is cleared every frame, so no earlier light carries over.
-            surfaces(iVit).a.SetFillColor(1118481)
-            surfaces(iVit).a.DrawBox(0, 0, 1024, 768)
-            surfaces(iVit).a.SetFillColor(0)
+            Surfaces(iVit).a.SetFillColor(1118481)
+            Surfaces(iVit).a.DrawBox(0, 0, 1024, 768)
+            Surfaces(iVit).a.SetFillColor(0)
 
             Dim Entity As clsObject
             CheckKeys()
@@ -381,7 +381,7 @@ Module modMain
                 Dim sr As Single = 6.28 * Rnd()
                 For fr As Single = -3.14 + sr To 3.14 + sr Step 0.1
                     Try
-                        surfaces(iVit).a.DrawLine(Entity.X + (Entity.Width / 2), Entity.Y + (Entity.Height / 2), Entity.X + (Entity.Width / 2) + Math.Cos(fr) * Entity.lightradius, Entity.Y + (Entity.Height / 2) + Math.Sin(fr) * Entity.lightradius)
+                        Surfaces(iVit).a.DrawLine(Entity.X + (Entity.Width / 2), Entity.Y + (Entity.Height / 2), Entity.X + (Entity.Width / 2) + Math.Cos(fr) * Entity.lightradius, Entity.Y + (Entity.Height / 2) + Math.Sin(fr) * Entity.lightradius)
                     Catch ex As Exception
                         DumpError(ex)
                     End Try
@@ -437,11 +437,11 @@ Module modMain
             For p As Integer = 0 To (nPlayers - 1)
                 ' The cone follows the direction of travel, not R. When a player is stopped,
                 ' Atan2(0, 0) is 0, so the light points right.
-                Dim r As Single = math.Atan2(Player(p).YV, Player(p).XV)
+                Dim r As Single = Math.Atan2(Player(p).YV, Player(p).XV)
                 ' The cone spans ±0.25 rad in 0.01 steps, about 51 lines of 400 px each.
                 For f As Single = (-0.25) + r To (+0.25) + r Step 0.01
 
-                    surfaces(iVit).a.DrawLine(Player(p).X + (Player(p).Width / 2), Player(p).Y + (Player(p).Height / 2), Player(p).X + (Math.Cos(f) * 400) + (Player(p).Width / 2), Player(p).Y + (Math.Sin(f) * 400) + (Player(p).Height / 2))
+                    Surfaces(iVit).a.DrawLine(Player(p).X + (Player(p).Width / 2), Player(p).Y + (Player(p).Height / 2), Player(p).X + (Math.Cos(f) * 400) + (Player(p).Width / 2), Player(p).Y + (Math.Sin(f) * 400) + (Player(p).Height / 2))
                 Next
             Next
 
