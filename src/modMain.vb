@@ -116,8 +116,8 @@ Module modMain
         surfBackBuffer.SetFillColor(vbBlack)
         surfBackBuffer.SetFillStyle(0)
         surfBackBuffer.SetForeColor(vbGreen)
-        Dim i As Object
-        Dim j As Object
+        Dim i As Integer
+        Dim j As Integer
         ' The intro draws a centred line that grows, then widens into a full band. Outro plays the
         ' same steps in reverse.
         For i = 1 To 384 Step 2
