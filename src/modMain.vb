@@ -15,7 +15,7 @@ Module modMain
     Public Player(1) As clsObject
     Public PlayerLives(1) As Integer
 
-    Public iAstroidSurfaceNr As Integer
+    Public iManetSurfaceNr As Integer
     Public iSkottSurfaceNr As Integer
     Public iBomSurfaceNr As Integer
     Public iMonsterSurfaceNr As Integer
@@ -57,7 +57,7 @@ Module modMain
         PlayerLives(1) = 3
         Dump("Loading surfaces...")
         iBomSurfaceNr = LoadSurface("bom.bmp")
-        iAstroidSurfaceNr = LoadSurface("manet.bmp")
+        iManetSurfaceNr = LoadSurface("manet.bmp")
         iSkottSurfaceNr = LoadSurface("skott.bmp")
         iMonsterSurfaceNr = LoadSurface("kraken.bmp")
         iSplatSurfaceNr = LoadSurface("splat.bmp")
@@ -231,7 +231,7 @@ Module modMain
             CheckKeys()
 
             If aKeys(78).Active Then
-                Objects.Add(New clsObject(iAstroidSurfaceNr, 1, 1, 1, 1, , , False))
+                Objects.Add(New clsObject(iManetSurfaceNr, 1, 1, 1, 1, , , False))
             End If
             If aKeys(50).Active Then
                 Objects.Add(New clsObject(iMonsterSurfaceNr, 1, 1, 1, 1, , , True))
@@ -467,7 +467,7 @@ Module modMain
         TempObjectsToAdd.Add(New clsObject(iMonsterSurfaceNr, 1, 1, 1, 1, , , True))
     End Sub
     Private Sub AddManet(ByVal source As Object, ByVal e As System.Timers.ElapsedEventArgs)
-        TempObjectsToAdd.Add(New clsObject(iAstroidSurfaceNr, 1, 1, 1, 1, , , False))
+        TempObjectsToAdd.Add(New clsObject(iManetSurfaceNr, 1, 1, 1, 1, , , False))
     End Sub
 
     Public Sub Dump(Optional ByVal s As String = "")

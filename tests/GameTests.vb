@@ -84,7 +84,7 @@ Public Class GameTests
         Run("xdotool", "keyup w", Nothing)
         Assert.Equal(0, Player(1).V)
         ' A jellyfish drifting right over player 2's place, as a timer adds it, hits nothing there.
-        Dim jellyfish As New clsObject(iAstroidSurfaceNr, 900, 740, 5, 0)
+        Dim jellyfish As New clsObject(iManetSurfaceNr, 900, 740, 5, 0)
         TempObjectsToAdd.Add(jellyfish)
         Assert.True(WaitFor(Function() jellyfish.X < 0))
         Assert.Equal(740, Player(1).Y)
@@ -117,7 +117,7 @@ Public Class GameTests
     Public Sub JellyfishAndMonstersCostALifeAndComeBackElsewhere()
         For Each key As String In {"KP_Add", "m"}
             Play(0, 10, 10)
-            Dim c() As Integer = If(key = "m", {iMonsterSurfaceNr, iSplatSurfaceNr}, {iAstroidSurfaceNr, iBomSurfaceNr})
+            Dim c() As Integer = If(key = "m", {iMonsterSurfaceNr, iSplatSurfaceNr}, {iManetSurfaceNr, iBomSurfaceNr})
             ' Explosions and splats last 5 frames: look for them while waiting.
             Dim seen As New HashSet(Of Integer)
             Assert.True(Hold(key, Function()
@@ -140,7 +140,7 @@ Public Class GameTests
         PlayerLives(0) = 1
         PlayerLives(1) = 2
         Assert.True(Hold("KP_Add", Function() PlayerLives(0) = 0))
-        Dim jellyfish As clsObject = Find(iAstroidSurfaceNr)
+        Dim jellyfish As clsObject = Find(iManetSurfaceNr)
         Dim x As Single = jellyfish.X, y As Single = jellyfish.Y
         ' Halted: no frame moves the jellyfish.
         Thread.Sleep(500)
